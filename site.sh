@@ -54,9 +54,11 @@ CONF
 
 stop() {
   [ -f "$RUN/nginx.pid" ] && nginx -c "$RUN/nginx.conf" -p "$RUN" -s stop || true
-  [ -f "$RUN/fastcgi.pid" ] && kill "$(cat "$RUN/fastcgi.pid")" 2>/dev/null || true
-  [ -f "$RUN/db.pid" ] && kill "$(cat "$RUN/db.pid")" 2>/dev/null || true
-  rm -f "$RUN/fastcgi.pid"
+  if [ -f "$RUN/fastcgi.pid" ]; then
+    local pid; pid=$(cat "$RUN/fastcgi.pid"); rm "$RUN/fastcgi.pid"
+    kill "$pid" 2>/dev/null && while kill -0 "$pid" 2>/dev/null; do sleep 0.2; done
+  fi
+  mariadb-admin --socket="$RUN/db.sock" shutdown 2>/dev/null || true
 }
 
 case "${1:-}" in
