@@ -18,7 +18,7 @@ start() {
     mariadb-install-db --user=root --datadir="$RUN/db" >"$RUN/db-install.log"
     new=1
   fi
-  mariadbd --user=root --datadir="$RUN/db" --socket="$RUN/db.sock" --pid-file="$RUN/db.pid" \
+  mariadbd --user=root --datadir="$RUN/db" --socket="$RUN/db.sock" \
     --bind-address=127.0.0.1 --port=$DB_PORT --skip-name-resolve >"$RUN/db.log" 2>&1 &
   for _ in $(seq 60); do mariadb-admin --socket="$RUN/db.sock" ping >/dev/null 2>&1 && break; sleep 1; done
   if [ -n "$new" ]; then
