@@ -11,7 +11,7 @@ Public Class CountryDictionaryview
 
     Private Shared initialized As Boolean
     Private Shared stringResource As Object
-    Private Shared fileDependencies As Object
+    Private Shared wrappedFileDependencies As Object
 
     <DebuggerNonUserCode()>
     Public Sub New()
@@ -30,7 +30,7 @@ Public Class CountryDictionaryview
             dependencies(3) = "~/admin/masterpage.master"
             dependencies(4) = "~/admin/masterpage.master.vb"
             dependencies(5) = "~/admin/CountryDictionaryview.aspx.vb"
-            fileDependencies = Me.GetWrappedFileDependencies(dependencies)
+            wrappedFileDependencies = Me.GetWrappedFileDependencies(dependencies)
             initialized = True
         End If
         ' The value is in seconds, so 30,000,000 s is about 347 days, which in effect removes the
@@ -269,7 +269,7 @@ Public Class CountryDictionaryview
         ' the tree is built and the page renders.
         Me.SetStringResourcePointer(stringResource, 0)
         BuildControlTree(Me)
-        Me.AddWrappedFileDependencies(fileDependencies)
+        Me.AddWrappedFileDependencies(wrappedFileDependencies)
     End Sub
 
     <DebuggerNonUserCode()>
