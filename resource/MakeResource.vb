@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' Writes the Win32 resource file (.res) that holds the site's string resource: RCDATA (type 10),
 ' name 101, language 0. This page's text (args(0)) stands at offset 24362; the bytes before it
 ' belong to other pages of the larger site and are blank filler here.
